@@ -261,7 +261,7 @@ namespace ESK4a_PrivateFunctions
 				a_argsConv[count]=a_args[i];
 				count = count + 1;
 			}
-			JALDETO.Conversion.CUnitConversion.DoUnitConversion(a_argsConv, a_env);
+			ESK4A_UnitConversion.DoUnitConversion(a_argsConv, a_env);
 			return true;
 		}
 
@@ -311,7 +311,7 @@ namespace ESK4a_PrivateFunctions
 				a_argsConv[count] = a_args[i];
 				count = count + 1;
 			}
-			JALDETO.Conversion.CUnitConversion.DoUnitConversionAfterUpload(a_argsConv, a_env);
+			ESK4A_UnitConversion.DoUnitConversionAfterUpload(a_argsConv, a_env);
 			return true;
 		}
 

@@ -10,7 +10,6 @@ Imports System.IO
 
 <Runtime.InteropServices.ProgId("ha45be01_1_00.CDtmMain")> _
 <Runtime.InteropServices.ComVisible(True)> _
-<Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None)> _
 <Microsoft.VisualBasic.ComClass("BAED81BD-293C-4ffd-8C2A-50C01F97BE21", "8685D478-63C4-4651-89A2-E82F4D104738", "C67D29C1-433D-41d9-A27E-6E57F24CDF29")> _
 Public Class CDtmMain
     Inherits CDtmMainPrototypeHART
