@@ -1,22 +1,26 @@
 ''' <summary>
 ''' Does the FDT frame's part for the DTM, which the frame can't be had for: registers the DTM as
 ''' regasm would, creates CDtmMain and the GUI control listed for HART by their ProgIds and shows
-''' the control, or, given a function name and its arguments, calls that private function.
+''' the control with the up/download control inside, or, given a function name and its arguments,
+''' calls that private function. The files beside it give the up/download control's arguments
+''' (UpDownload.txt, one argument a line) and the device's memory (Device.txt).
 ''' </summary>
 Public Module Program
 
     Private ReadOnly DtmAssembly As Assembly = GetType(ha45be01_1_00.CDtmMain).Assembly
+    Private ReadOnly Folder As String = Path.GetDirectoryName(GetType(Program).Assembly.Location)
 
     <STAThread()>
     Public Sub Main(ByVal args() As String)
         CallComFunctions(GetType(ComRegisterFunctionAttribute))
         Try
             Dim dtm As Object = CreateObject("ha45be01_1_00.CDtmMain")
-            Dim env As New CAppEnvironment With {.AppPath = dtm.InstallationPath, .Language = "en", .AppropriateGuiLabel = "ha45be01"}
+            Dim env As New CAppEnvironment With {.AppPath = dtm.InstallationPath, .Language = "en", .AppropriateGuiLabel = "ha45be01",
+                                            .Communication = New CHartDevice(Path.Combine(Folder, "Device.txt"))}
             If args.Length > 0 Then
                 CallFunction(args, env)
             Else
-                ShowFrame(dtm)
+                ShowFrame(dtm, env)
             End If
         Finally
             CallComFunctions(GetType(ComUnregisterFunctionAttribute))
@@ -42,9 +46,21 @@ Public Module Program
         Return DirectCast(guiType.GetCustomAttributes(GetType(ProgIdAttribute), False)(0), ProgIdAttribute).Value
     End Function
 
-    Private Sub ShowFrame(ByVal dtm As Object)
+    ''' <summary>
+    ''' Creates the up/download control through its factory, as the framework does, with the
+    ''' arguments of UpDownload.txt.
+    ''' </summary>
+    Public Function CreateUpDownload(ByVal env As IAppEnvironment) As Control
+        Dim args() As IFunctionArgument = File.ReadAllLines(Path.Combine(Folder, "UpDownload.txt")).Select(AddressOf ParseArgument).ToArray()
+        Return ESK4a_VB.ESK4a_PrivateFunctions.CUpDownloadDeviceData.UpDownloadDeviceData(args, env)
+    End Function
+
+    Private Sub ShowFrame(ByVal dtm As Object, ByVal env As IAppEnvironment)
         Dim gui As Object = CreateObject(HartGuiProgId())
         gui.Dock = DockStyle.Fill
+        Dim upDownload As Control = CreateUpDownload(env)
+        upDownload.Dock = DockStyle.Fill
+        gui.Controls.Add(upDownload)
         Dim about As New Button With {.Text = "About", .Dock = DockStyle.Bottom}
         AddHandler about.Click, Sub() dtm.AboutDialog()
         Dim window As New Form With {.Text = gui.AssemblyName, .Width = 800, .Height = 600}
