@@ -148,8 +148,8 @@ namespace ESK4a_PrivateFunctions
                 }
                 // The result is written back in the current culture, which can give exponent form
                 // such as "1E-05". The "E+" removal keeps the '+' of "1E+20" from being read as an
-                // addition.
-                Term = Term.Replace("$" + Vals, CalculateTerm(a_TermVals[Vals].ToString(), a_TermVals).ToString());
+                // addition. Only this key is replaced, so "$T1" leaves "$T10" as it is.
+                Term = Term.Substring(0, Term.IndexOf("$T")) + CalculateTerm(a_TermVals[Vals].ToString(), a_TermVals).ToString() + Term.Substring(TermStartChar);
                 while (Term.IndexOf("E+") != -1)
                     Term = Term.Replace("E+", "E");
             }
@@ -236,9 +236,9 @@ namespace ESK4a_PrivateFunctions
 
                 Result = (double.Parse(LeftVal) * double.Parse(RightVal));
 
-                // Replace changes every occurrence of the same operand text, and all of them have
-                // the same value.
-                Term = Term.Replace(LeftVal + "*" + RightVal, Result.ToString());
+                // Only the operation just evaluated is replaced, between the operators that end its
+                // operands, so "2*3+12*3" becomes "6+12*3".
+                Term = Term.Substring(0, Term.IndexOf("*") - LeftVal.Length) + Result.ToString() + Term.Substring(TermStartChar);
             }
 
             while (Term.IndexOf("E+") != -1)
@@ -317,7 +317,7 @@ namespace ESK4a_PrivateFunctions
 
                 Result = (double.Parse(LeftVal) / double.Parse(RightVal));
 
-                Term = Term.Replace(LeftVal + "/" + RightVal, Result.ToString());
+                Term = Term.Substring(0, Term.IndexOf("/") - LeftVal.Length) + Result.ToString() + Term.Substring(TermStartChar);
             }
 
             while (Term.IndexOf("E+") != -1)
@@ -395,7 +395,7 @@ namespace ESK4a_PrivateFunctions
 
                 Result = (double.Parse(LeftVal) + double.Parse(RightVal));
 
-                Term = Term.Replace(LeftVal + "+" + RightVal, Result.ToString());
+                Term = Term.Substring(0, Term.IndexOf("+") - LeftVal.Length) + Result.ToString() + Term.Substring(TermStartChar);
             }
 
             while (Term.IndexOf("E+") != -1)
@@ -491,21 +491,28 @@ namespace ESK4a_PrivateFunctions
                 {
                     LeftVal = "-" + LeftVal;
                     Term = "-" + Term;
+                    TermStartChar++;
                     NegExist = false;
                 }
 
                 Result = (double.Parse(LeftVal) - double.Parse(RightVal));
 
-                Term = Term.Replace("EM", "E-").Replace(LeftVal + "-" + RightVal, Result.ToString());
+                // The first subtraction's left operand starts the term, so the term goes on after
+                // its right operand.
+                Term = (Result.ToString() + Term.Substring(TermStartChar)).Replace("EM", "E-");
 
-                // Once the only minus left is at position 0 it is the sign of the result, as in
-                // "-8". Going on would try to subtract with an empty left operand.
-                if (Term.Replace("E-", "EM").LastIndexOf("-") == 0)
-                { break; }
+                // A minus at position 0 is the sign of the result, as in "-10-5" after "10-20-5".
+                // It is taken off like the one at the start, so the next subtraction has its left
+                // operand.
+                if (Term[0] == '-')
+                {
+                    NegExist = true;
+                    Term = Term.Remove(0, 1);
+                }
             }
 
-            // Reached when the term had a leading minus and no subtraction, as in "-4", so the
-            // sign is put back before parsing.
+            // Reached when the term had a leading minus and no subtraction, as in "-4", or when
+            // the last subtraction gave a negative result, so the sign is put back before parsing.
             if (NegExist)
             {
                 Term = "-" + Term;

@@ -143,6 +143,22 @@ namespace CsTests
         }
 
         [Fact]
+        public void CalculateFormulaReplacesOnlyTheOperationAtHand()
+        {
+            Assert.Equal(42, UC.CalculateFormula(2, "VALUE*3+12*3"), 9);
+            Assert.Equal(0.25, UC.CalculateFormula(8, "VALUE/2/8/2"), 9);
+            Assert.Equal(30, UC.CalculateFormula(5, "VALUE+5+15+5"), 9);
+            Assert.Equal(6.1, UC.CalculateFormula(9, "VALUE-1-0.9-1"), 9);
+            Assert.Equal(68, UC.CalculateFormula(1, "VALUE*2+(1)+(2)+(3)+(4)+(5)+(6)+(7)+(8)+(9)+(10)+(11)"), 9);
+        }
+
+        [Fact]
+        public void CalculateFormulaGoesOnSubtractingPastANegativeResult()
+        {
+            Assert.Equal(-15, UC.CalculateFormula(10, "VALUE-20-5"), 9);
+        }
+
+        [Fact]
         public void CalculateFormulaRefusesAFormulaWithoutKeyword()
         {
             Assert.Throws<ArgumentException>(() => UC.CalculateFormula(1, "2*3"));
