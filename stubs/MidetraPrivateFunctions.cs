@@ -28,8 +28,7 @@ namespace MIDETRA.DTM.PrivateFunctions
     public enum TCurrentAction
     {
         None,
-        Read,
-        Write
+        Read
     }
 
     public interface IFunctionArgument
