@@ -1,6 +1,7 @@
 // Stand-in for the HART device behind the DTM: its memory by communication item, filled from a
 // data file (item TAB value a line). A write stores, a read gives back, and an item that the
 // device does not hold is refused with a response code and its text.
+using System;
 using System.Collections.Generic;
 using System.IO;
 using MIDETRA.DTM.PrivateFunctions;
@@ -25,18 +26,18 @@ namespace MIDETRA.DTM.Device
 
         public ICommunicationItemEventArgs Read(IFunctionArgument[] a_items)
         {
-            foreach (IFunctionArgument item in a_items)
-            {
-                if (!Holds(item))
-                {
-                    return new CCommunicationItemEventArgs(item.CommunicationItem);
-                }
-                item.Value = m_memory[item.CommunicationItem];
-            }
-            return null;
+            return Transfer(a_items, item => item.Value = m_memory[item.CommunicationItem]);
         }
 
         public ICommunicationItemEventArgs Write(IFunctionArgument[] a_items)
+        {
+            return Transfer(a_items, item => m_memory[item.CommunicationItem] = item.Value);
+        }
+
+        /// <summary>
+        /// Transfers the items in turn and stops at the first one that the device does not hold.
+        /// </summary>
+        private ICommunicationItemEventArgs Transfer(IFunctionArgument[] a_items, Action<IFunctionArgument> a_transfer)
         {
             foreach (IFunctionArgument item in a_items)
             {
@@ -44,7 +45,7 @@ namespace MIDETRA.DTM.Device
                 {
                     return new CCommunicationItemEventArgs(item.CommunicationItem);
                 }
-                m_memory[item.CommunicationItem] = item.Value;
+                a_transfer(item);
             }
             return null;
         }
