@@ -40,6 +40,11 @@ Public Class UpDownloadTests
     ''' Shows the control with a device whose memory is Device.txt with the given lines changed.
     ''' </summary>
     Private Sub Start(ParamArray deviceChanges() As String)
+        SetDevice(deviceChanges)
+        Show(Frame.Program.CreateUpDownload(Env))
+    End Sub
+
+    Private Sub SetDevice(ParamArray deviceChanges() As String)
         Dim memory As List(Of String) = File.ReadAllLines(Path.Combine(Folder, "Device.txt")).ToList()
         For Each change As String In deviceChanges
             memory.RemoveAll(Function(line) line.Split(ControlChars.Tab)(0) = change.Split(ControlChars.Tab)(0))
@@ -47,7 +52,10 @@ Public Class UpDownloadTests
         Next
         File.WriteAllLines(Path.Combine(Temp, "Device.txt"), memory)
         Env.Communication = New CHartDevice(Path.Combine(Temp, "Device.txt"))
-        Control = DirectCast(Frame.Program.CreateUpDownload(Env), CUpDownloadDeviceData)
+    End Sub
+
+    Private Sub Show(upDownload As Object)
+        Control = DirectCast(upDownload, CUpDownloadDeviceData)
         Control.Dock = DockStyle.Fill
         Window.Controls.Add(Control)
         Window.Show()
@@ -221,6 +229,28 @@ Public Class UpDownloadTests
         ReadSaveAndLoad("R_UNIT" & ControlChars.Tab & "99")
         Assert.Equal("Values not accepted:" & Environment.NewLine & "PV unit: 99 was not accepted and reset to degC", Info)
         Assert.Equal("32", Control.FunctionArguments.First(Function(a) a.ID = "W_UNIT").Value)
+    End Sub
+
+    ''' <summary>
+    ''' The frame's arguments with one read/write pair for each I/O module argument, 286 and 293,
+    ''' added at the end of the read and of the write section so that the rows stay matched.
+    ''' </summary>
+    <Theory>
+    <InlineData("3", "3", "I/O module = Not connected : connect the I/O module")>
+    <InlineData("0", "3", "Second I/O module = Not connected : connect the I/O module")>
+    <InlineData("0", "0", "")>
+    Public Sub AnIOModuleArgumentAtThreeGivesTheConnectHintAfterRead(value286 As String, value293 As String, expected As String)
+        SetDevice("IO1" & ControlChars.Tab & "0", "IO2" & ControlChars.Tab & "0")
+        Dim lines As List(Of String) = File.ReadAllLines(Path.Combine(Folder, "UpDownload.txt")).ToList()
+        Dim states As String = ";RawDisplayList=0: Connected|3: Not connected"
+        lines.InsertRange(lines.IndexOf("StartWriteDeviceConfigData"), {
+            ";ID=R_IO1;Name=I/O module;DataSource=Device;CommunicationItem=IO1" & states,
+            ";ID=R_IO2;Name=Second I/O module;DataSource=Device;CommunicationItem=IO2" & states})
+        lines.Add(value286 & ";ID=286;Name=I/O module;CommunicationItem=IO1" & states)
+        lines.Add(value293 & ";ID=293;Name=Second I/O module;CommunicationItem=IO2" & states)
+        Show(CUpDownloadDeviceData.UpDownloadDeviceData(lines.Select(AddressOf Frame.Program.ParseArgument).ToArray(), Env))
+        Click("btn_ReadFromDevice")
+        Assert.Equal(expected, Info)
     End Sub
 
 End Class
