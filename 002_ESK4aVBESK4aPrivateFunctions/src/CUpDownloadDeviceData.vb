@@ -1285,11 +1285,11 @@ Public Class CUpDownloadDeviceData
                         Dim readParamCtrl As ParameterControl = DirectCast(paramCtrlRead, ParameterControl)
                         Dim paramCtrlWrite As ParameterControl = DirectCast(ctrl, ParameterControl)
                         Dim visctrlWrite As IParameterControl = paramCtrlWrite
-                        ' A file line matches when its first tab field equals the ID of the read
-                        ' control in the same row. The value then goes to the write control's
-                        ' argument, so saved files carry read-side IDs. The first matching line
-                        ' wins.
-                        Dim ResultLine As String = visibleParamIDList.Find(Function(singleline As String) singleline.Split(argsSplit, StringSplitOptions.None)(0) = readParamCtrl.ParameterId)
+                        ' A file line matches when it has a value, the third tab field, and its
+                        ' first tab field equals the ID of the read control in the same row. The
+                        ' value then goes to the write control's argument, so saved files carry
+                        ' read-side IDs. The first matching line wins.
+                        Dim ResultLine As String = visibleParamIDList.Find(Function(singleline As String) singleline.Split(argsSplit, StringSplitOptions.None)(0) = readParamCtrl.ParameterId AndAlso singleline.Split(argsSplit, StringSplitOptions.None).Length > 2)
                         If ResultLine IsNot Nothing Then
                             ' the visibility reveals read only - if the code is found in the file
                             Dim SentryIndex As Integer = -1
@@ -1297,8 +1297,7 @@ Public Class CUpDownloadDeviceData
                             SentryIndex = Array.FindIndex(FunctionArguments, Function(arg) arg.ID = paramCtrlWrite.ParameterId)
                             If SentryIndex >= 0 Then
 
-                                ' The third tab field is the value. A matching line with fewer
-                                ' than three fields throws an IndexOutOfRangeException here.
+                                ' The third tab field is the value.
                                 FunctionArguments(SentryIndex).Value = ResultLine.Split(argsSplit, StringSplitOptions.None)(2)
                                 paramCtrlWrite.Visible = True
 
@@ -1368,18 +1367,21 @@ Public Class CUpDownloadDeviceData
 
         Dim PasswordIndex As Integer = Array.FindIndex(FunctionArguments, Function(arg) arg.ID = PasswordCode)
 
-        If WriteProtectCodeIndex < 0 AndAlso PasswordIndex < 0 Then
+        If WriteProtectCodeIndex < 0 OrElse PasswordIndex < 0 Then
             AppEnvironment.ShowMessage("Parameters to disable protection not found!", AppEnvironment.AppropriateGuiLabel, MessageBoxButtons.OKCancel, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            m_CommState = pfcCommState.None
             Exit Sub
         End If
 
+        ' The codes that disable the protection are the DefaultValues that the parameter file gives
+        ' the two arguments.
         Dim DisableProtectParameters(1) As IFunctionArgument
 
         DisableProtectParameters(0) = FunctionArguments(WriteProtectCodeIndex)
-        DisableProtectParameters(0).Value = "125"
+        DisableProtectParameters(0).Value = DisableProtectParameters(0).DefaultValue
 
         DisableProtectParameters(1) = FunctionArguments(PasswordIndex)
-        DisableProtectParameters(1).Value = "DEVICE_PASSWORD_PLACEHOLDER"
+        DisableProtectParameters(1).Value = DisableProtectParameters(1).DefaultValue
 
         WriteToDevice(DisableProtectParameters)
 
@@ -1395,7 +1397,9 @@ Public Class CUpDownloadDeviceData
     Private Sub tlpUpDownload_CellPaint(sender As Object, e As System.Windows.Forms.TableLayoutCellPaintEventArgs) Handles tlpUpDownload.CellPaint
         ' Frames the write cell of the error row with a red 2 px pen.
         If m_ErrRow >= 0 AndAlso e.Column = CInt(tlpColumn.WriteData) AndAlso e.Row = m_ErrRow Then
-            e.Graphics.DrawRectangle(New Pen(Color.Red, 2), e.CellBounds)
+            Using RedPen As New Pen(Color.Red, 2)
+                e.Graphics.DrawRectangle(RedPen, e.CellBounds)
+            End Using
         End If
 
     End Sub

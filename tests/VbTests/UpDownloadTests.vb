@@ -54,6 +54,17 @@ Public Class UpDownloadTests
         Env.Communication = New CHartDevice(Path.Combine(Temp, "Device.txt"))
     End Sub
 
+    ''' <summary>
+    ''' Shows the control created by its factory from the given lines of a parameter file.
+    ''' </summary>
+    Private Sub ShowArguments(lines As IEnumerable(Of String))
+        Show(CUpDownloadDeviceData.UpDownloadDeviceData(lines.Select(AddressOf Frame.Program.ParseArgument).ToArray(), Env))
+    End Sub
+
+    Private Function ParameterFile() As List(Of String)
+        Return File.ReadAllLines(Path.Combine(Folder, "UpDownload.txt")).ToList()
+    End Function
+
     Private Sub Show(upDownload As Object)
         Control = DirectCast(upDownload, CUpDownloadDeviceData)
         Control.Dock = DockStyle.Fill
@@ -118,7 +129,8 @@ Public Class UpDownloadTests
     End Function
 
     ''' <summary>
-    ''' Reads, saves, and loads the saved file with the given read-side values changed.
+    ''' Reads, saves, and loads the saved file with the given read-side values changed. A change
+    ''' without a value cuts the line to its ID and label.
     ''' </summary>
     Private Sub ReadSaveAndLoad(ParamArray changes() As String)
         Click("btn_ReadFromDevice")
@@ -128,7 +140,7 @@ Public Class UpDownloadTests
         For Each change As String In changes
             Dim fields() As String = change.Split(ControlChars.Tab)
             Dim index As Integer = Array.FindIndex(lines, Function(line) line.StartsWith(fields(0) & ControlChars.Tab))
-            lines(index) = String.Join(ControlChars.Tab, fields(0), "", fields(1))
+            lines(index) = If(fields.Length = 1, String.Join(ControlChars.Tab, lines(index).Split(ControlChars.Tab).Take(2)), String.Join(ControlChars.Tab, fields(0), "", fields(1)))
         Next
         File.WriteAllLines(Path.Combine(Temp, "edited.txt"), lines)
         ClickWithFile("btn_LoadFromFile", Path.Combine(Temp, "edited.txt"))
@@ -206,6 +218,34 @@ Public Class UpDownloadTests
     End Sub
 
     <Fact>
+    Public Sub WriteDisablesTheProtectionWithTheCodesThatTheParameterFileGives()
+        SetDevice()
+        ShowArguments(ParameterFile().Select(Function(line) line.Replace("DefaultValue=125;", "DefaultValue=7;").Replace("DefaultValue=DEVICE_PASSWORD_PLACEHOLDER;", "DefaultValue=secret;")))
+        ReadSaveAndLoad()
+        WriteAndWait()
+        Dim codes() As IFunctionArgument = {New CFunctionArgument With {.CommunicationItem = "WP"}, New CFunctionArgument With {.CommunicationItem = "PW"}}
+        Env.Communication.Read(codes)
+        Assert.Equal({"7", "secret"}, codes.Select(Function(code) code.Value))
+    End Sub
+
+    <Fact>
+    Public Sub WriteWithoutThePasswordParameterSaysSo()
+        SetDevice()
+        ShowArguments(ParameterFile().Select(Function(line) If(line.StartsWith("W_PW;"), "W_NONE" & line.Substring(4), line)))
+        ReadSaveAndLoad()
+        WriteAndWait()
+        Assert.Equal({"Parameters to disable protection not found!"}, Env.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub ALoadedLineWithoutAValueHidesItsWriteRow()
+        Start()
+        ReadSaveAndLoad("R_DAMP")
+        Assert.False(DirectCast(Cell(3, 1), ParameterControl).ItemVisible)
+        Assert.True(DirectCast(Cell(3, 0), ParameterControl).ItemVisible)
+    End Sub
+
+    <Fact>
     Public Sub AnItemThatTheDeviceRefusesStopsTheWriteNamingThatParameter()
         Start("TAG")
         ReadSaveAndLoad()
@@ -241,14 +281,14 @@ Public Class UpDownloadTests
     <InlineData("0", "0", "")>
     Public Sub AnIOModuleArgumentAtThreeGivesTheConnectHintAfterRead(value286 As String, value293 As String, expected As String)
         SetDevice("IO1" & ControlChars.Tab & "0", "IO2" & ControlChars.Tab & "0")
-        Dim lines As List(Of String) = File.ReadAllLines(Path.Combine(Folder, "UpDownload.txt")).ToList()
+        Dim lines As List(Of String) = ParameterFile()
         Dim states As String = ";RawDisplayList=0: Connected|3: Not connected"
         lines.InsertRange(lines.IndexOf("StartWriteDeviceConfigData"), {
             ";ID=R_IO1;Name=I/O module;DataSource=Device;CommunicationItem=IO1" & states,
             ";ID=R_IO2;Name=Second I/O module;DataSource=Device;CommunicationItem=IO2" & states})
         lines.Add(value286 & ";ID=286;Name=I/O module;CommunicationItem=IO1" & states)
         lines.Add(value293 & ";ID=293;Name=Second I/O module;CommunicationItem=IO2" & states)
-        Show(CUpDownloadDeviceData.UpDownloadDeviceData(lines.Select(AddressOf Frame.Program.ParseArgument).ToArray(), Env))
+        ShowArguments(lines)
         Click("btn_ReadFromDevice")
         Assert.Equal(expected, Info)
     End Sub
