@@ -26,10 +26,9 @@ namespace ESK4a_PrivateFunctions
 				}
 				catch (Exception)
 				{
-					// An unparsable input yields today's date instead of an error, so the caller
-					// cannot tell a failed parse from a valid one.
-					dt = DateTime.Now;
-					return dt.ToString("dd.MM.yyyy");
+					// An unparsable input is given back as it is, so no date is shown that the
+					// text does not hold.
+					return a_args[1].Value;
 				}
 			}
 			else

@@ -154,12 +154,91 @@ namespace ESK4a_PrivateFunctions
                     Term = Term.Replace("E+", "E");
             }
 
+            //calc divisions
+
+            while (Term.IndexOf("/") != -1)
+            {
+                LeftVal = string.Empty;
+                RightVal = string.Empty;
+                TermStopChar = Term.IndexOf("/") - 1;
+
+                while (TermStopChar >= 0)
+                {
+                    if (Term[TermStopChar] >= '0' & Term[TermStopChar] <= '9' | Term[TermStopChar] == DecSep[0] | Term[TermStopChar] == 'E')
+                    {
+                        LeftVal = Term[TermStopChar].ToString() + LeftVal;
+                    }
+                    else if (Term[TermStopChar] == '+' | Term[TermStopChar] == '-' | Term[TermStopChar] == '*' | Term[TermStopChar] == '/')
+                    {
+                        if (Term[TermStopChar] == '-' & TermStopChar == 0)
+                        {
+                            LeftVal = Term[TermStopChar].ToString() + LeftVal;
+                        }
+                        else if (Term[TermStopChar] == '-' & Term[TermStopChar - 1] == 'E')
+                        {
+                            LeftVal = Term[TermStopChar].ToString() + LeftVal;
+                        }
+                        else
+                        {
+                            break;
+                        }
+                    }
+                    else
+                    {
+                        throw (new ArgumentException("Invalid Formula String!"));
+                    }
+
+                    TermStopChar--;
+
+                }
+
+                TermStopChar = Term.Length - 1;
+                TermStartChar = Term.IndexOf("/") + 1;
+
+                while (TermStartChar <= TermStopChar)
+                {
+                    if (Term[TermStartChar] >= '0' & Term[TermStartChar] <= '9' | Term[TermStartChar] == DecSep[0] | Term[TermStartChar] == 'E')
+                    {
+                        RightVal = RightVal + Term[TermStartChar].ToString();
+                    }
+                    else if (Term[TermStartChar] == '+' | Term[TermStartChar] == '-' | Term[TermStartChar] == '*' | Term[TermStartChar] == '/')
+                    {
+                        if (TermStartChar == Term.IndexOf("/") + 1 & Term[TermStartChar] == '-')
+                        {
+                            RightVal = RightVal + Term[TermStartChar].ToString();
+                        }
+                        else if (Term[TermStartChar] == '-' & Term[TermStartChar - 1] == 'E')
+                        {
+                            RightVal = RightVal + Term[TermStartChar].ToString();
+                        }
+                        else
+                        {
+                            break;
+                        }
+                    }
+                    else
+                    {
+                        throw (new ArgumentException("Invalid Formula String!"));
+                    }
+
+                    TermStartChar++;
+
+                }
+
+                Result = (double.Parse(LeftVal) / double.Parse(RightVal));
+
+                Term = Term.Substring(0, Term.IndexOf("/") - LeftVal.Length) + Result.ToString() + Term.Substring(TermStartChar);
+            }
+
+            while (Term.IndexOf("E+") != -1)
+                Term = Term.Replace("E+", "E");
+
             //calc multiplication
 
             while (Term.IndexOf("*") != -1)
             {
-                // All multiplications are done before any division, then all additions, then all
-                // subtractions, each from the left; so "8/2*2" evaluates 2*2 first and gives 2.
+                // All divisions are done before any multiplication, each from the left, so "8/2*2"
+                // gives 8: a divisor is always the number right after its '/'.
                 LeftVal = string.Empty;
                 RightVal = string.Empty;
                 TermStopChar = Term.IndexOf("*") - 1;
@@ -244,86 +323,12 @@ namespace ESK4a_PrivateFunctions
             while (Term.IndexOf("E+") != -1)
                 Term = Term.Replace("E+", "E");
 
-            //calc divisions
-
-            while (Term.IndexOf("/") != -1)
-            {
-                LeftVal = string.Empty;
-                RightVal = string.Empty;
-                TermStopChar = Term.IndexOf("/") - 1;
-
-                while (TermStopChar >= 0)
-                {
-                    if (Term[TermStopChar] >= '0' & Term[TermStopChar] <= '9' | Term[TermStopChar] == DecSep[0] | Term[TermStopChar] == 'E')
-                    {
-                        LeftVal = Term[TermStopChar].ToString() + LeftVal;
-                    }
-                    else if (Term[TermStopChar] == '+' | Term[TermStopChar] == '-' | Term[TermStopChar] == '*' | Term[TermStopChar] == '/')
-                    {
-                        if (Term[TermStopChar] == '-' & TermStopChar == 0)
-                        {
-                            LeftVal = Term[TermStopChar].ToString() + LeftVal;
-                        }
-                        else if (Term[TermStopChar] == '-' & Term[TermStopChar - 1] == 'E')
-                        {
-                            LeftVal = Term[TermStopChar].ToString() + LeftVal;
-                        }
-                        else
-                        {
-                            break;
-                        }
-                    }
-                    else
-                    {
-                        throw (new ArgumentException("Invalid Formula String!"));
-                    }
-
-                    TermStopChar--;
-
-                }
-
-                TermStopChar = Term.Length - 1;
-                TermStartChar = Term.IndexOf("/") + 1;
-
-                while (TermStartChar <= TermStopChar)
-                {
-                    if (Term[TermStartChar] >= '0' & Term[TermStartChar] <= '9' | Term[TermStartChar] == DecSep[0] | Term[TermStartChar] == 'E')
-                    {
-                        RightVal = RightVal + Term[TermStartChar].ToString();
-                    }
-                    else if (Term[TermStartChar] == '+' | Term[TermStartChar] == '-' | Term[TermStartChar] == '*' | Term[TermStartChar] == '/')
-                    {
-                        if (TermStartChar == Term.IndexOf("/") + 1 & Term[TermStartChar] == '-')
-                        {
-                            RightVal = RightVal + Term[TermStartChar].ToString();
-                        }
-                        else if (Term[TermStartChar] == '-' & Term[TermStartChar - 1] == 'E')
-                        {
-                            RightVal = RightVal + Term[TermStartChar].ToString();
-                        }
-                        else
-                        {
-                            break;
-                        }
-                    }
-                    else
-                    {
-                        throw (new ArgumentException("Invalid Formula String!"));
-                    }
-
-                    TermStartChar++;
-
-                }
-
-                Result = (double.Parse(LeftVal) / double.Parse(RightVal));
-
-                Term = Term.Substring(0, Term.IndexOf("/") - LeftVal.Length) + Result.ToString() + Term.Substring(TermStartChar);
-            }
-
-            while (Term.IndexOf("E+") != -1)
-                Term = Term.Replace("E+", "E");
-
             //calc additions
+
+            // A subtraction is added as the negative of its right operand, and "--" as a plus, so
+            // that "10-2+3" is evaluated from the left as "10+-2+3". A minus at the start or after
+            // an operator or 'E' is a sign and stays.
+            Term = System.Text.RegularExpressions.Regex.Replace(Term, "(?<=[0-9" + System.Text.RegularExpressions.Regex.Escape(DecSep) + "])--?", m => m.Value == "--" ? "+" : "+-");
             while (Term.IndexOf("+") != -1)
             {
                 LeftVal = string.Empty;
@@ -403,6 +408,8 @@ namespace ESK4a_PrivateFunctions
 
             //calc subtractions
 
+            // The additions above took in every subtraction that follows a number, so a minus
+            // left here is a sign.
             NegExist = false;
             // A leading minus is the sign of the first number, not an operator. It is taken off
             // here so the search for '-' finds the first real subtraction, and it is put back on

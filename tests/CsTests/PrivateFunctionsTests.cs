@@ -33,9 +33,9 @@ namespace CsTests
         }
 
         [Fact]
-        public void DateConversionGivesTodayForAnUnparsableInput()
+        public void DateConversionKeepsAnUnparsableRfc1123TextAndGivesTodayForAnUnparsableGermanDate()
         {
-            Assert.Equal(DateTime.Today.ToString("dd.MM.yyyy"), PF.DateConversion(Args.Of("1", "01.02.2020"), m_env));
+            Assert.Equal("01.02.2020", PF.DateConversion(Args.Of("1", "01.02.2020"), m_env));
             string rfc = PF.DateConversion(Args.Of("0", "no date"), m_env);
             Assert.Equal(DateTime.Today, DateTime.ParseExact(rfc, "r", CultureInfo.InvariantCulture).Date);
         }

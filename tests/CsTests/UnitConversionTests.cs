@@ -159,6 +159,14 @@ namespace CsTests
         }
 
         [Fact]
+        public void CalculateFormulaWorksFromTheLeftAmongOperatorsOfOneRank()
+        {
+            Assert.Equal(11, UC.CalculateFormula(10, "VALUE-2+3"), 9);
+            Assert.Equal(8, UC.CalculateFormula(8, "VALUE/2*2"), 9);
+            Assert.Equal(9, UC.CalculateFormula(-3, "5-VALUE+1"), 9);
+        }
+
+        [Fact]
         public void CalculateFormulaRefusesAFormulaWithoutKeyword()
         {
             Assert.Throws<ArgumentException>(() => UC.CalculateFormula(1, "2*3"));
