@@ -19,7 +19,7 @@ namespace ESK4a_PrivateFunctions
             string Term;
             int TermStopChar;
             int TermStartChar;
-            int MulIndex;
+            int CloseBracketIndex;
 
             if (a_Formula.IndexOf("BASE") != -1)
             {
@@ -71,11 +71,11 @@ namespace ESK4a_PrivateFunctions
             {
                 TermStopChar = 0;
                 TermStartChar = -1;
-                MulIndex = -1;
+                CloseBracketIndex = -1;
                 // Scans to the first ')'; the last '(' seen before it opens the innermost pair.
                 // For "(2*(3+1))" the first pass stores "3+1" as T0 and leaves "(2*$T0)". The
                 // second pass stores "2*$T0" as T1 and leaves "$T1".
-                while (MulIndex == -1)
+                while (CloseBracketIndex == -1)
                 {
                     if (Term[TermStopChar].ToString() == "(")
                     {
@@ -84,7 +84,7 @@ namespace ESK4a_PrivateFunctions
                     }
                     else if (Term[TermStopChar].ToString() == ")")
                     {
-                        MulIndex = TermStopChar;
+                        CloseBracketIndex = TermStopChar;
                     }
                     else
                     {
@@ -93,11 +93,11 @@ namespace ESK4a_PrivateFunctions
                 }
                 //extracting and calc brakets of smallest arguments
                 components.Add(
-                    Term.Substring(TermStartChar + 1, MulIndex - TermStartChar - 1), 
+                    Term.Substring(TermStartChar + 1, CloseBracketIndex - TermStartChar - 1), 
                     "T" + components.Count.ToString(), null, null);
 
                 Term = Term
-                    .Replace(Term.Substring(TermStartChar, MulIndex - TermStartChar + 1), 
+                    .Replace(Term.Substring(TermStartChar, CloseBracketIndex - TermStartChar + 1), 
                     "$T" + (components.Count - 1).ToString());
             }
             
@@ -115,7 +115,7 @@ namespace ESK4a_PrivateFunctions
             double Result;
             string Term = a_Term;
             string DecSep = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator[0].ToString();
-            string Vals;
+            string Key;
             int TermStopChar, TermStartChar;
             string LeftVal, RightVal;
             bool NegExist;
@@ -131,14 +131,14 @@ namespace ESK4a_PrivateFunctions
             // keys of inner brackets.
             while (Term.IndexOf("$T") != -1)
             {
-                Vals = "T";
+                Key = "T";
                 TermStopChar = Term.Length - 1;
                 TermStartChar = Term.IndexOf("$T") + 2;
                 while (TermStartChar <= TermStopChar)
                 {
                     if (Term[TermStartChar] >= '0' & Term[TermStartChar] <= '9')
                     {
-                        Vals = Vals + Term[TermStartChar].ToString();
+                        Key = Key + Term[TermStartChar].ToString();
                         TermStartChar++;
                     }
                     else
@@ -149,7 +149,7 @@ namespace ESK4a_PrivateFunctions
                 // The result is written back in the current culture, which can give exponent form
                 // such as "1E-05". The "E+" removal keeps the '+' of "1E+20" from being read as an
                 // addition. Only this key is replaced, so "$T1" leaves "$T10" as it is.
-                Term = Term.Substring(0, Term.IndexOf("$T")) + CalculateTerm(a_TermVals[Vals].ToString(), a_TermVals).ToString() + Term.Substring(TermStartChar);
+                Term = Term.Substring(0, Term.IndexOf("$T")) + CalculateTerm(a_TermVals[Key].ToString(), a_TermVals).ToString() + Term.Substring(TermStartChar);
                 while (Term.IndexOf("E+") != -1)
                     Term = Term.Replace("E+", "E");
             }
@@ -570,8 +570,7 @@ namespace ESK4a_PrivateFunctions
             {
                 CTurboDataSet DMod = new CTurboDataSet();
 
-                System.String PathName = string.Empty;
-                PathName = a_env.AppPath + "\\XMLData\\DTMDataModel.xml";
+                string PathName = a_env.AppPath + "\\XMLData\\DTMDataModel.xml";
 
                 // The data model is read again on every call: first from XMLData under the
                 // application path, then from XMLData in its parent.
@@ -653,8 +652,6 @@ namespace ESK4a_PrivateFunctions
         /// </summary>
         public static bool DoUnitConversionAfterUpload(IFunctionArgument[] a_args, IAppEnvironment a_env)
         {
-            bool returnVal = true;
-
             IFunctionArgument[] newargs = new IFunctionArgument[3];
 
             for (int i = 0; i < 3; i++)
@@ -696,7 +693,7 @@ namespace ESK4a_PrivateFunctions
                 a_args[2].Value = a_args[1].Value; //Set to new unit even if no values exist
             }
 
-            return (returnVal);
+            return true;
         }
         
         /// <summary>
