@@ -44,7 +44,7 @@ Public Class CUpDownloadDeviceData
         ''' all parameters which are used by wirte
         ''' </summary>
         ''' <remarks></remarks>
-        VisibleWriteArgsIDLis ' List Of pararaeters, which are used for write (with which the data is converted to the tables)
+        VisibleWriteArgsIDList ' List Of pararaeters, which are used for write (with which the data is converted to the tables)
         ''' <summary>
         ''' Parameter with the maximum curve points, which are allowed. So in this parameter is the information hidden, how much data is linked to the Function Arguments (maybe not all are linked and controlled by KMT)
         ''' </summary>
@@ -387,11 +387,6 @@ Public Class CUpDownloadDeviceData
         Dim UDControls(tlpUpDownload.Controls.Count - 1) As Control
         tlpUpDownload.Controls.CopyTo(UDControls, 0)
 
-        Dim ctrlNotUsed As Control = Array.Find(UDControls, Function(ctrl As Control)
-                                                                ' goes through control collection and checks if control is ParameterControl and ParameterID matches
-                                                                Return (TypeOf ctrl Is ParameterControl) AndAlso DirectCast(ctrl, ParameterControl).ParameterId = aFunctionArg.ID AndAlso tlpUpDownload.GetColumn(ctrl) = column
-                                                            End Function)
-
         Dim ctrlFound As Control = Nothing
 
 
@@ -619,7 +614,7 @@ Public Class CUpDownloadDeviceData
             Dim Msgs As String = "Exception occured in " & ControlChars.NewLine & _
                                     "Assembly: " & System.Reflection.Assembly.GetExecutingAssembly.ToString & ControlChars.NewLine & _
                                     "Function: " & System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.ToString & "." & _
-                                    CStr(System.Reflection.MethodBase.GetCurrentMethod().Name) & ControlChars.NewLine & _
+                                    System.Reflection.MethodBase.GetCurrentMethod().Name & ControlChars.NewLine & _
                                     "Exception Source: " & ex.Source & ControlChars.NewLine & _
                                     "Exception Message: " & ex.Message
             AppEnvironment.ShowMessage(Msgs, Label, MessageBoxButtons.OK, Icon, MessageBoxDefaultButton.Button1)
@@ -637,10 +632,10 @@ Public Class CUpDownloadDeviceData
     ''' Gets the calculated box height
     ''' </summary>
     ''' <param name="textBox">the textbox of which the height need to be calculated</param>
-    ''' <param name="maxOutoutLines">the maximum number of lines which are displayed</param>
+    ''' <param name="maxOutputLines">the maximum number of lines which are displayed</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function GetTextBoxHeight(ByVal textBox As TextBox, ByVal maxOutoutLines As Integer) As Integer
+    Private Function GetTextBoxHeight(ByVal textBox As TextBox, ByVal maxOutputLines As Integer) As Integer
         With textBox
             Dim borderHeight As Integer = 0
 
@@ -662,10 +657,10 @@ Public Class CUpDownloadDeviceData
                 If (lineCnt <= cMaxOutputLines) Then
                     ' For example, 3 lines measured at 39 px high with a FixedSingle border of 2
                     ' px give 39 / 3 × 3 + 4 = 43 px. More than cMaxOutputLines lines are capped
-                    ' at maxOutoutLines lines.
+                    ' at maxOutputLines lines.
                     Return CInt(textHeight / .Lines.Length * lineCnt + borderHeight * 2)
                 Else
-                    Return CInt(textHeight / .Lines.Length * maxOutoutLines + borderHeight * 2)
+                    Return CInt(textHeight / .Lines.Length * maxOutputLines + borderHeight * 2)
                 End If
             End If
 
@@ -682,7 +677,7 @@ Public Class CUpDownloadDeviceData
             End If
             .AppendText(If(String.IsNullOrEmpty(.Text), outputText, Environment.NewLine & outputText))
             .Visible = True
-            .Height = GetTextBoxHeight(txtLoadWriteInfo, 3)
+            .Height = GetTextBoxHeight(txtLoadWriteInfo, cMaxOutputLines)
         End With
     End Sub
 
@@ -729,14 +724,14 @@ Public Class CUpDownloadDeviceData
                 ' The message is placed above existing text, not appended.
                 .Text = If(String.IsNullOrEmpty(.Text), TextOutput, TextOutput & Environment.NewLine & .Text)
 
-                .Height = GetTextBoxHeight(txtLoadWriteInfo, 3)
+                .Height = GetTextBoxHeight(txtLoadWriteInfo, cMaxOutputLines)
                 .Visible = True
             End With
         End If
     End Sub
 
     Private Sub OutputAcceptError(ByVal a_parameters() As IFunctionArgument)
-        Dim IsAcccepted As Boolean = False
+        Dim IsNotAccepted As Boolean = False
 
         Dim UserArg As IFunctionArgument
         Dim textOutput As String = String.Empty
@@ -755,18 +750,18 @@ Public Class CUpDownloadDeviceData
         Next
 
         ' Set when at least one value differs. Only then is the text box replaced.
-        IsAcccepted = Not String.IsNullOrEmpty(textOutput)
+        IsNotAccepted = Not String.IsNullOrEmpty(textOutput)
 
         ' if not accepted add the header tensts
-        If IsAcccepted Then
+        If IsNotAccepted Then
             textOutput = GetTranslatorEntry("msg_NotAcceptedValues") & textOutput
         End If
 
         ' output the text
-        If IsAcccepted Then
+        If IsNotAccepted Then
             With txtLoadWriteInfo
                 .Text = textOutput
-                .Height = GetTextBoxHeight(txtLoadWriteInfo, 3)
+                .Height = GetTextBoxHeight(txtLoadWriteInfo, cMaxOutputLines)
                 .Visible = True
             End With
         End If
@@ -782,9 +777,8 @@ Public Class CUpDownloadDeviceData
         ' Response codes are joined with commas, e.g. "ResponseCode = 5,2".
         If ResponseCode.Length > 0 Then
             TextOutput = "ResponseCode = " & ResponseCode(0).ToString()
-            Dim TempString As String = ","
             For i = 1 To ResponseCode.Length - 1
-                TextOutput = TextOutput & TempString & ResponseCode(i).ToString()
+                TextOutput = TextOutput & "," & ResponseCode(i).ToString()
             Next
             Information.Add(TextOutput)
         End If
@@ -804,7 +798,7 @@ Public Class CUpDownloadDeviceData
         End If
 
         ' Only arguments from the write section whose communication item matches are considered.
-        Dim Parameters As IFunctionArgument() = GetFunctionArgumentByCommunicationItem(a_args.Item(), CInt(m_StartWriteDeviceConfigData), FunctionArguments.Length - CInt(m_StartWriteDeviceConfigData))
+        Dim Parameters As IFunctionArgument() = GetFunctionArgumentByCommunicationItem(a_args.Item(), m_StartWriteDeviceConfigData, FunctionArguments.Length - m_StartWriteDeviceConfigData)
         If Parameters.Length >= 1 Then
             TextOutput = TextOutput & " :"
 
@@ -835,7 +829,7 @@ Public Class CUpDownloadDeviceData
             If m_ErrRow > -1 Then
                 .Text &= "   - " & GetTranslatorEntry("msg_ClickToScrollInotView")
             End If
-            .Height = GetTextBoxHeight(txtLoadWriteInfo, 3)
+            .Height = GetTextBoxHeight(txtLoadWriteInfo, cMaxOutputLines)
             .Visible = True
         End With
 
@@ -1102,7 +1096,7 @@ Public Class CUpDownloadDeviceData
                 End If
             End If
 
-            txtLoadWriteInfo.Height = GetTextBoxHeight(txtLoadWriteInfo, 3)
+            txtLoadWriteInfo.Height = GetTextBoxHeight(txtLoadWriteInfo, cMaxOutputLines)
 
 
         Finally
@@ -1143,18 +1137,18 @@ Public Class CUpDownloadDeviceData
             C = tlpUpDownload.GetControlFromPosition(CInt(tlpColumn.ReadData), row)
             If C IsNot Nothing AndAlso TypeOf C Is ParameterControl Then
                 Dim paramCtrl As ParameterControl = DirectCast(C, ParameterControl)
-                Dim visctrlSaveMove As IParameterControl = paramCtrl
+                Dim visctrlSave As IParameterControl = paramCtrl
 
                 ' save data only for visible controls
-                If visctrlSaveMove.ItemVisible Then
+                If visctrlSave.ItemVisible Then
                     ' check only if the data is really provided
                     ' get the corrensponding function argument to read the version
-                    Dim SentryIndex As Integer = -1
+                    Dim ArgumentIndex As Integer = -1
                     ' Saves the argument's Value, not the control's displayed text. Rows whose ID
                     ' has no argument are skipped.
-                    SentryIndex = Array.FindIndex(FunctionArguments, Function(arg) arg.ID = paramCtrl.ParameterId)
-                    If SentryIndex >= 0 Then
-                        existingConfig.Add(String.Join(ControlChars.Tab, {paramCtrl.ParameterId, paramCtrl.LabelText, FunctionArguments(SentryIndex).Value, FunctionArguments(SentryIndex).DisplayValue}))
+                    ArgumentIndex = Array.FindIndex(FunctionArguments, Function(arg) arg.ID = paramCtrl.ParameterId)
+                    If ArgumentIndex >= 0 Then
+                        existingConfig.Add(String.Join(ControlChars.Tab, {paramCtrl.ParameterId, paramCtrl.LabelText, FunctionArguments(ArgumentIndex).Value, FunctionArguments(ArgumentIndex).DisplayValue}))
                     End If
 
                 End If
@@ -1177,12 +1171,12 @@ Public Class CUpDownloadDeviceData
             ' exception gets the full assembly and method report.
             If Runtime.InteropServices.Marshal.GetHRForException(ex) <> -2147024864 Then
                 Label = "Exception occured in " & System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.ToString & "." & _
-                          CStr(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                          System.Reflection.MethodBase.GetCurrentMethod().Name
 
                 Msg = "Exception occured in " & ControlChars.NewLine & _
                 "Assembly: " & System.Reflection.Assembly.GetExecutingAssembly.ToString & ControlChars.NewLine & _
                 "Function: " & System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.ToString & "." & _
-                CStr(System.Reflection.MethodBase.GetCurrentMethod().Name) & ControlChars.NewLine & _
+                System.Reflection.MethodBase.GetCurrentMethod().Name & ControlChars.NewLine & _
                 "Exception Source: " & ex.Source & ControlChars.NewLine & _
                 "Exception Message: " & ex.Message
             End If
@@ -1244,12 +1238,12 @@ Public Class CUpDownloadDeviceData
             ' Same split as in Save: plain message for one HRESULT, full report for all others.
             If Runtime.InteropServices.Marshal.GetHRForException(ex) <> -2147024864 Then
                 Label = "Exception occured in " & System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.ToString & "." & _
-                          CStr(System.Reflection.MethodBase.GetCurrentMethod().Name)
+                          System.Reflection.MethodBase.GetCurrentMethod().Name
 
                 Msg = "Exception occured in " & ControlChars.NewLine & _
                 "Assembly: " & System.Reflection.Assembly.GetExecutingAssembly.ToString & ControlChars.NewLine & _
                 "Function: " & System.Reflection.MethodBase.GetCurrentMethod().ReflectedType.ToString & "." & _
-                CStr(System.Reflection.MethodBase.GetCurrentMethod().Name) & ControlChars.NewLine & _
+                System.Reflection.MethodBase.GetCurrentMethod().Name & ControlChars.NewLine & _
                 "Exception Source: " & ex.Source & ControlChars.NewLine & _
                 "Exception Message: " & ex.Message
             End If
@@ -1271,7 +1265,7 @@ Public Class CUpDownloadDeviceData
         ' So it is not necessary to change here the visibility for all read only parameters, which are not visible but 
         ' with a value. These sure values are the default values.
 
-        Dim strCheckIDList As String = FunctionArguments(CInt(funcArgGeneral.VisibleWriteArgsIDLis)).Value.Replace(" ", "")
+        Dim strCheckIDList As String = FunctionArguments(CInt(funcArgGeneral.VisibleWriteArgsIDList)).Value.Replace(" ", "")
         Dim strCheckIDs As New List(Of String)(strCheckIDList.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries))
 
         Dim argsSplit As String() = New String() {ControlChars.Tab}
@@ -1292,13 +1286,13 @@ Public Class CUpDownloadDeviceData
                         Dim ResultLine As String = visibleParamIDList.Find(Function(singleline As String) singleline.Split(argsSplit, StringSplitOptions.None)(0) = readParamCtrl.ParameterId AndAlso singleline.Split(argsSplit, StringSplitOptions.None).Length > 2)
                         If ResultLine IsNot Nothing Then
                             ' the visibility reveals read only - if the code is found in the file
-                            Dim SentryIndex As Integer = -1
+                            Dim ArgumentIndex As Integer = -1
 
-                            SentryIndex = Array.FindIndex(FunctionArguments, Function(arg) arg.ID = paramCtrlWrite.ParameterId)
-                            If SentryIndex >= 0 Then
+                            ArgumentIndex = Array.FindIndex(FunctionArguments, Function(arg) arg.ID = paramCtrlWrite.ParameterId)
+                            If ArgumentIndex >= 0 Then
 
                                 ' The third tab field is the value.
-                                FunctionArguments(SentryIndex).Value = ResultLine.Split(argsSplit, StringSplitOptions.None)(2)
+                                FunctionArguments(ArgumentIndex).Value = ResultLine.Split(argsSplit, StringSplitOptions.None)(2)
                                 paramCtrlWrite.Visible = True
 
                             End If
@@ -1311,7 +1305,7 @@ Public Class CUpDownloadDeviceData
                             End If
                         End If
 
-                        ' IDs listed in VisibleWriteArgsIDLis are always shown, even when the file
+                        ' IDs listed in VisibleWriteArgsIDList are always shown, even when the file
                         ' does not contain them.
                         If strCheckIDs.Contains(paramCtrlWrite.ParameterId) Then
                             ' Check if the default Value is written, also for not visible parameters
@@ -1420,7 +1414,7 @@ Public Class CUpDownloadDeviceData
         ' The first click goes to the first difference. Later clicks move to the next one and wrap
         ' around to the first after the last.
         If m_DifferentRowPos = -1 Then
-            m_DifferentRowPos = m_DifferentRowList(CInt(0))
+            m_DifferentRowPos = m_DifferentRowList(0)
         Else
             ResetSelectedDiffIcon()
 
@@ -1431,10 +1425,10 @@ Public Class CUpDownloadDeviceData
                 If idx + 1 < m_DifferentRowList.Count Then
                     m_DifferentRowPos = m_DifferentRowList(idx + 1)
                 Else
-                    m_DifferentRowPos = m_DifferentRowList(CInt(0))
+                    m_DifferentRowPos = m_DifferentRowList(0)
                 End If
             Else
-                m_DifferentRowPos = m_DifferentRowList(CInt(0))
+                m_DifferentRowPos = m_DifferentRowList(0)
             End If
         End If
         ' check if a diff exist
@@ -1493,7 +1487,7 @@ Public Class CUpDownloadDeviceData
                 ' The range stops two before the StartWriteDeviceConfigCurve marker. The argument
                 ' directly in front of the marker is not written in this stage. Only arguments
                 ' whose write-column control is visible are sent, i.e. those found in the loaded
-                ' file or listed in VisibleWriteArgsIDLis.
+                ' file or listed in VisibleWriteArgsIDList.
                 For index = (m_StartWriteDeviceConfigData + 1) To (m_StartWriteDeviceConfigCurve - 1 - 1)
                     Dim C As Control = GetParameterControlByFunctionArgument(FunctionArguments(index), tlpColumn.WriteData)
                     If C IsNot Nothing AndAlso TypeOf C Is ParameterControl AndAlso DirectCast(C, IParameterControl).ItemVisible Then
@@ -1504,7 +1498,7 @@ Public Class CUpDownloadDeviceData
                 WriteToDevice(CPlist.ToArray)
                 ' The progress text names the first and last entry of CPlist, so at least one
                 ' visible write control must lie in this range.
-                OutputLoadWriteInfo(GetTranslatorEntry("msg_TransmittingParameters") & String.Format("'{0}'", CPlist(CInt(0)).Name) & "  ..  " & String.Format("'{0}'", CPlist(CPlist.Count - 1).Name))
+                OutputLoadWriteInfo(GetTranslatorEntry("msg_TransmittingParameters") & String.Format("'{0}'", CPlist(0).Name) & "  ..  " & String.Format("'{0}'", CPlist(CPlist.Count - 1).Name))
 
             Case pfcCommState.DisableKMTParamProtection
 
@@ -1519,7 +1513,7 @@ Public Class CUpDownloadDeviceData
                 ' The first two arguments after the marker are not part of this stage's write.
                 index = index + 2
 
-                Dim idxFirstXValue As Integer = 0
+                Dim XYPointCount As Integer = 0
 
                 ' Indices of the first X value and of the calibration point count are looked up by
                 ' parameter ID. XValueIndex splits the range into the parameters written ahead of
@@ -1540,29 +1534,29 @@ Public Class CUpDownloadDeviceData
                         ' the value for the first x1 point will be used after the write transaction to get the old X1-Value
                         CPlistP.Add(FunctionArguments(index1))
 
-                        ' idxFirstXValue is only set when the calibration count lies between the
+                        ' XYPointCount is only set when the calibration count lies between the
                         ' start index and XValueIndex. Otherwise it stays 0, and no X/Y pairs are
                         ' added to the write.
                         If index1 = CalibCountIndex Then
                             ' The stored count plus one gives the number of X/Y points to send. A
                             ' count of 4 sends 5 points.
-                            idxFirstXValue = FunctionArguments(index1).IntValue + 1
+                            XYPointCount = FunctionArguments(index1).IntValue + 1
                         End If
 
                     ElseIf index1 < XValueIndex + m_MaxCurvesData Then
                         ' the X1 and Y1 values will be used after a write transaction to get the old X1,Y1-Value. So in the write table they will written in the first row and later copied to X1 and Y1
                         If (index1 < XValueIndex + m_MaxCurvePoints * m_CountOfCurveCoordinates) Then
                             ' The first m_MaxCurvePoints * m_CountOfCurveCoordinates arguments
-                            ' form the X block. Only the first idxFirstXValue *
+                            ' form the X block. Only the first XYPointCount *
                             ' m_CountOfCurveCoordinates of them are kept. With 5 points and 2
                             ' coordinates that is 10.
-                            If CPListX.Count < (idxFirstXValue * m_CountOfCurveCoordinates) Then
+                            If CPListX.Count < (XYPointCount * m_CountOfCurveCoordinates) Then
                                 CPListX.Add(FunctionArguments(index1))
                             End If
                         Else
                             ' Everything after the X block goes to the Y block, capped the same
                             ' way. Blocks of further curves add nothing once the cap is reached.
-                            If CPListY.Count < (idxFirstXValue * m_CountOfCurveCoordinates) Then
+                            If CPListY.Count < (XYPointCount * m_CountOfCurveCoordinates) Then
                                 CPListY.Add(FunctionArguments(index1))
                             End If
                         End If
@@ -1573,9 +1567,9 @@ Public Class CUpDownloadDeviceData
                 Dim CPList As New List(Of IFunctionArgument)
                 Dim idx As Integer = 0
                 ' Two entries are taken from each list per point, in the order X(i), X(i+1), Y(i),
-                ' Y(i+1). Each list must therefore hold at least 2 × idxFirstXValue entries. 5
+                ' Y(i+1). Each list must therefore hold at least 2 × XYPointCount entries. 5
                 ' points give 20 arguments.
-                For index1 = 0 To idxFirstXValue - 1
+                For index1 = 0 To XYPointCount - 1
                     CPList.Add(CPListX(idx))
                     CPList.Add(CPListX(idx + 1))
                     CPList.Add(CPListY(idx))
@@ -1601,21 +1595,18 @@ Public Class CUpDownloadDeviceData
                 Dim FirstXValueIndex As Integer = Array.FindIndex(FunctionArguments, Function(arg) arg.ID = ParamIDCalibPointsXY)
 
                 Dim ParamIDLastCurveData As String = Me.FunctionArguments(CInt(funcArgGeneral.LastCurveData)).Value
-                Dim LastCurveData As Integer = Array.FindIndex(FunctionArguments, Function(arg) arg.ID = ParamIDLastCurveData)
+                Dim LastCurveDataIndex As Integer = Array.FindIndex(FunctionArguments, Function(arg) arg.ID = ParamIDLastCurveData)
 
                 Dim LastCurvList As New List(Of IFunctionArgument)
 
                 ' Sends every argument from just after the X/Y range up to and including the
                 ' LastCurveData argument. With XValueIndex 100 and 40 curve values, this starts at
                 ' index 140.
-                For index = (FirstXValueIndex + m_MaxCurvesData) To LastCurveData
+                For index = (FirstXValueIndex + m_MaxCurvesData) To LastCurveDataIndex
                     LastCurvList.Add(FunctionArguments(index))
                 Next
 
-                Dim List As New List(Of IFunctionArgument)
-                List.AddRange(LastCurvList)
-
-                WriteToDevice(List.ToArray)
+                WriteToDevice(LastCurvList.ToArray)
                 OutputLoadWriteInfo(GetTranslatorEntry("msg_TransmittingEndLinearizationTable"))
 
             Case pfcCommState.WriteEndCurveData
@@ -1624,13 +1615,13 @@ Public Class CUpDownloadDeviceData
 
                 Dim ParamIDLastCurveData As String = Me.FunctionArguments(CInt(funcArgGeneral.LastCurveData)).Value
 
-                Dim LastCurveData As Integer = Array.FindIndex(FunctionArguments, Function(arg) arg.ID = ParamIDLastCurveData)
+                Dim LastCurveDataIndex As Integer = Array.FindIndex(FunctionArguments, Function(arg) arg.ID = ParamIDLastCurveData)
 
                 Dim List As New List(Of IFunctionArgument)
 
                 ' Writes all remaining arguments up to the end of FunctionArguments, regardless of
                 ' visibility.
-                For index = (LastCurveData + 1) To (FunctionArguments.Length - 1)
+                For index = (LastCurveDataIndex + 1) To (FunctionArguments.Length - 1)
                     List.Add(FunctionArguments(index))
                 Next
 
@@ -1657,33 +1648,33 @@ Public Class CUpDownloadDeviceData
                 SetButtonState(AppEnvironment.CurrentAction, False)
 
                 ' CByte throws an OverflowException if IntValue lies outside 0..255.
-                Dim LoadableBytes As Byte = CByte(FunctionArguments(CInt(funcArgGeneral.AdditionalTransmitterStatusByte1)).IntValue())
-                Dim LoadableBytes2 As Byte = CByte(FunctionArguments(CInt(funcArgGeneral.AdditionalTransmitterStatusByte2)).IntValue())
-                Dim LoadableBytes3 As Byte = CByte(FunctionArguments(CInt(funcArgGeneral.AdditionalTransmitterStatusByte3)).IntValue())
+                Dim StatusByte1 As Byte = CByte(FunctionArguments(CInt(funcArgGeneral.AdditionalTransmitterStatusByte1)).IntValue())
+                Dim StatusByte2 As Byte = CByte(FunctionArguments(CInt(funcArgGeneral.AdditionalTransmitterStatusByte2)).IntValue())
+                Dim StatusByte3 As Byte = CByte(FunctionArguments(CInt(funcArgGeneral.AdditionalTransmitterStatusByte3)).IntValue())
 
                 Dim TextOutput As String = String.Empty
                 ' Only byte 1 bits 3 to 5, byte 2 bits 0 and 1, and byte 3 bits 0 and 1 are
                 ' checked. Any of them set reports an invalid linearisation table and lists the
                 ' bit texts taken from RawDisplayList at the same position.
-                If IsBitSet(LoadableBytes, 3) Then
+                If IsBitSet(StatusByte1, 3) Then
                     TextOutput = TextOutput & Environment.NewLine & "Byte 1, Bit " & FunctionArguments(CInt(funcArgGeneral.AdditionalTransmitterStatusByte1)).RawDisplayList(3)
                 End If
-                If IsBitSet(LoadableBytes, 4) Then
+                If IsBitSet(StatusByte1, 4) Then
                     TextOutput = TextOutput & Environment.NewLine & "Byte 1, Bit " & FunctionArguments(CInt(funcArgGeneral.AdditionalTransmitterStatusByte1)).RawDisplayList(4)
                 End If
-                If IsBitSet(LoadableBytes, 5) Then
+                If IsBitSet(StatusByte1, 5) Then
                     TextOutput = TextOutput & Environment.NewLine & "Byte 1, Bit " & FunctionArguments(CInt(funcArgGeneral.AdditionalTransmitterStatusByte1)).RawDisplayList(5)
                 End If
-                If IsBitSet(LoadableBytes2, 0) Then
+                If IsBitSet(StatusByte2, 0) Then
                     TextOutput = TextOutput & Environment.NewLine & "Byte 2, Bit " & FunctionArguments(CInt(funcArgGeneral.AdditionalTransmitterStatusByte2)).RawDisplayList(0)
                 End If
-                If IsBitSet(LoadableBytes2, 1) Then
+                If IsBitSet(StatusByte2, 1) Then
                     TextOutput = TextOutput & Environment.NewLine & "Byte 2, Bit " & FunctionArguments(CInt(funcArgGeneral.AdditionalTransmitterStatusByte2)).RawDisplayList(1)
                 End If
-                If IsBitSet(LoadableBytes3, 0) Then
+                If IsBitSet(StatusByte3, 0) Then
                     TextOutput = TextOutput & Environment.NewLine & "Byte 3, Bit " & FunctionArguments(CInt(funcArgGeneral.AdditionalTransmitterStatusByte3)).RawDisplayList(0)
                 End If
-                If IsBitSet(LoadableBytes3, 1) Then
+                If IsBitSet(StatusByte3, 1) Then
                     TextOutput = TextOutput & Environment.NewLine & "Byte 3, Bit " & FunctionArguments(CInt(funcArgGeneral.AdditionalTransmitterStatusByte3)).RawDisplayList(1)
                 End If
 
