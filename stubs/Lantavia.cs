@@ -1,5 +1,5 @@
-// Stand-in for the LANTAVIA libraries (EventLog, Core, ProcessModel) that part 005 names:
-// empty types, as 005 only names them in its contracts.
+// Stand-in for the LANTAVIA libraries (EventLog, Core, ProcessModel) that the data model contracts
+// (MIDETRA.DTM.Model.DataModel) name: empty types, as the contracts only name them.
 namespace LANTAVIA.Libraries.EventLog
 {
     public interface IEventLog { }
