@@ -1283,7 +1283,10 @@ Public Class CUpDownloadDeviceData
                         ' first tab field equals the ID of the read control in the same row. The
                         ' value then goes to the write control's argument, so saved files carry
                         ' read-side IDs. The first matching line wins.
-                        Dim ResultLine As String = visibleParamIDList.Find(Function(singleline As String) singleline.Split(argsSplit, StringSplitOptions.None)(0) = readParamCtrl.ParameterId AndAlso singleline.Split(argsSplit, StringSplitOptions.None).Length > 2)
+                        Dim ResultLine As String = visibleParamIDList.Find(Function(singleline As String)
+                                                                               Dim fields() As String = singleline.Split(argsSplit, StringSplitOptions.None)
+                                                                               Return fields(0) = readParamCtrl.ParameterId AndAlso fields.Length > 2
+                                                                           End Function)
                         If ResultLine IsNot Nothing Then
                             ' the visibility reveals read only - if the code is found in the file
                             Dim ArgumentIndex As Integer = -1
