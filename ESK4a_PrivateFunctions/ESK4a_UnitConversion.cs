@@ -408,8 +408,9 @@ namespace ESK4a_PrivateFunctions
 
             //calc subtractions
 
-            // The additions above took in every subtraction that follows a number, so a minus
-            // left here is a sign.
+            // The additions above took in every subtraction that follows a digit, so a minus left
+            // here is a sign, or follows a result such as "Infinity" from a division by zero, which
+            // the loop below reports as an invalid formula.
             NegExist = false;
             // A leading minus is the sign of the first number, not an operator. It is taken off
             // here so the search for '-' finds the first real subtraction, and it is put back on
